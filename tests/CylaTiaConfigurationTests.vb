@@ -20,17 +20,20 @@ Public Class CylaTiaConfigurationTests
     <Fact>
     Public Sub FolderSettingsUseTheirOwnValueNames()
         Dim Folder As String = NewTempPath()
+        Dim Config As String = Path.Combine(Folder, "Config")
+        Dim Logs As String = Path.Combine(Folder, "Logs")
+        Dim Program As String = Path.Combine(Folder, "Program")
 
-        CylaTiaConfiguration.ConfigurationDirectory = New DirectoryInfo(Path.Combine(Folder, "Config"))
-        CylaTiaConfiguration.LoggingDirectory = New DirectoryInfo(Path.Combine(Folder, "Logs"))
-        CylaTiaConfiguration.ProgramDirectory = New DirectoryInfo(Path.Combine(Folder, "Program"))
+        CylaTiaConfiguration.ConfigurationDirectory = New DirectoryInfo(Config)
+        CylaTiaConfiguration.LoggingDirectory = New DirectoryInfo(Logs)
+        CylaTiaConfiguration.ProgramDirectory = New DirectoryInfo(Program)
 
-        Assert.Equal(Path.Combine(Folder, "Config"), ReadRaw(String.Empty, "Configuration Directory"))
-        Assert.Equal(Path.Combine(Folder, "Logs"), ReadRaw(String.Empty, "Activity Log Directory"))
-        Assert.Equal(Path.Combine(Folder, "Program"), ReadRaw(String.Empty, "Program Directory"))
-        Assert.Equal(Path.Combine(Folder, "Config"), CylaTiaConfiguration.ConfigurationDirectory.FullName)
-        Assert.Equal(Path.Combine(Folder, "Logs"), CylaTiaConfiguration.LoggingDirectory.FullName)
-        Assert.Equal(Path.Combine(Folder, "Program"), CylaTiaConfiguration.ProgramDirectory.FullName)
+        Assert.Equal(Config, ReadRaw(String.Empty, "Configuration Directory"))
+        Assert.Equal(Logs, ReadRaw(String.Empty, "Activity Log Directory"))
+        Assert.Equal(Program, ReadRaw(String.Empty, "Program Directory"))
+        Assert.Equal(Config, CylaTiaConfiguration.ConfigurationDirectory.FullName)
+        Assert.Equal(Logs, CylaTiaConfiguration.LoggingDirectory.FullName)
+        Assert.Equal(Program, CylaTiaConfiguration.ProgramDirectory.FullName)
     End Sub
 
     <Fact>
