@@ -59,11 +59,13 @@ Public Class CylaTiaConfiguration
     End Function
 
     ''' <summary>
+    ''' Returns Nothing when "Application Directory" is missing or empty, as GetDirectoryValue does.
     ''' The stored directory is treated as the 32-bit one. A trailing "64" is removed or added to
     ''' match BitDepth, so C:\App64 gives C:\App for 32-bit and C:\App gives C:\App64 for 64-bit.
     ''' </summary>
     Public Shared Function GetApplicationDirectory(BitDepth As PlatformBitDepth) As DirectoryInfo
         Dim AppRootDirName As String = CStr(CylaTiaRegistry.GetValue(String.Empty, "Application Directory"))
+        If String.IsNullOrEmpty(AppRootDirName) Then Return Nothing
 
         Select Case BitDepth
             Case PlatformBitDepth.Platform32Bit

@@ -19,8 +19,10 @@ Public Class CylaTiaRegistry
             KeyForReturn = OpenRootKey(Writable)
         Else
             Using RootKey As RegistryKey = OpenRootKey()
-                KeyForReturn = RootKey.OpenSubKey(RelativePath.Replace("/", "\"), Writable)
-                RootKey.Close()
+                If RootKey IsNot Nothing Then
+                    KeyForReturn = RootKey.OpenSubKey(RelativePath.Replace("/", "\"), Writable)
+                    RootKey.Close()
+                End If
             End Using
         End If
 

@@ -24,6 +24,11 @@ Public Class UserAccountIdentifier
             id.PostofficeName = Me.PostofficeName
     End Function
 
+    ' Equal identifiers give equal texts, so they hash alike in a Dictionary or HashSet.
+    Public Overrides Function GetHashCode() As Integer
+        Return ToString().GetHashCode()
+    End Function
+
     Public Overrides Function ToString() As String
         ' Example: bob in po1 gives "bob@po1".
         Return String.Format("{0}@{1}", Username, PostofficeName)

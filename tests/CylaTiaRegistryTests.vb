@@ -12,6 +12,14 @@ Public Class CylaTiaRegistryTests
         Assert.NotNull(Registry.LocalMachine.OpenSubKey(RootPath & "\Keys\Made\Deep"))
         Assert.NotNull(CylaTiaRegistry.OpenKey("Keys/Made/Deep"))
         Assert.Null(CylaTiaRegistry.OpenKey("Keys\Absent"))
+
+        ' Without the root key (no installer yet) a subkey reads as absent too.
+        Registry.LocalMachine.DeleteSubKeyTree(RootPath)
+        Try
+            Assert.Null(CylaTiaRegistry.OpenKey("Keys/Made/Deep"))
+        Finally
+            Registry.LocalMachine.CreateSubKey(RootPath).Close()
+        End Try
     End Sub
 
     <Fact>

@@ -7,6 +7,7 @@ Public Class UserAccountIdentifierTests
         Dim Bob As New UserAccountIdentifier("bob", "po1")
 
         Assert.True(Bob.Equals(New UserAccountIdentifier("bob", "po1")))
+        Assert.Contains(New UserAccountIdentifier("bob", "po1"), New HashSet(Of UserAccountIdentifier) From {Bob})
         Assert.False(Bob.Equals(New UserAccountIdentifier("bob", "po2")))
         Assert.False(Bob.Equals(New UserAccountIdentifier("ann", "po1")))
         Assert.False(Bob.Equals(Nothing))
