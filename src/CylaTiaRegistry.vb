@@ -133,10 +133,10 @@ Public Class CylaTiaRegistry
 
     Public Shared Function GetDirectoryValue(KeyRelativePath As String, ValueName As String) As DirectoryInfo
         Dim DirValue As DirectoryInfo = Nothing
-        Dim FileName As String = CStr(GetValue(KeyRelativePath, ValueName))
+        Dim DirName As String = CStr(GetValue(KeyRelativePath, ValueName))
         ' A missing or empty value yields Nothing.
-        If Not String.IsNullOrEmpty(FileName) Then
-            DirValue = New DirectoryInfo(FileName)
+        If Not String.IsNullOrEmpty(DirName) Then
+            DirValue = New DirectoryInfo(DirName)
         End If
 
         Return DirValue
