@@ -143,6 +143,6 @@ Public Class CylaTiaRegistry
     End Function
 
     Public Shared Sub SetValue(KeyRelativePath As String, ValueName As String, Value As DirectoryInfo)
-        SetValue(KeyRelativePath, ValueName, CObj(Value.FullName))
+        SetValue(KeyRelativePath, ValueName, Value.FullName)
     End Sub
 End Class
